@@ -1,0 +1,82 @@
+''' <summary>
+''' A message template held as one line of text: fields are joined by SEPARATOR, and backslash, LF
+''' and CR are escaped as \\, \n and \r.
+''' </summary>
+Public Class SMS
+    Implements System.IComparable(Of SMS)
+
+    Public Const SEPARATOR As Char = "|"c
+
+    Private sDescription As String
+    Private sMessage As String
+    Private sNote As String
+
+    Public Sub New(ByVal Description As String, ByVal Message As String, ByVal Note As String)
+        sDescription = Description.Trim
+        sMessage = Message
+        sNote = Note
+    End Sub
+
+    Public ReadOnly Property Description As String
+        Get
+            Return sDescription
+        End Get
+    End Property
+
+    Public ReadOnly Property Message As String
+        Get
+            Return sMessage
+        End Get
+    End Property
+
+    Public ReadOnly Property Note As String
+        Get
+            Return sNote
+        End Get
+    End Property
+
+    Public Overrides Function ToString() As String
+        Dim s As String = sDescription & SEPARATOR & sMessage & SEPARATOR & sNote
+        ' Backslashes are escaped first; otherwise the backslashes added for \n and \r would be
+        ' doubled as well.
+        s = s.Replace("\", "\\")
+        s = s.Replace(Chars.LineFeed, "\n")
+        s = s.Replace(Chars.Return, "\r")
+        Return s
+    End Function
+
+    Public Shared Function FromString(ByVal s As String) As SMS
+        ' Empty input or fewer than two fields gives Nothing. A missing note becomes an empty
+        ' string, and the constructor trims the description.
+        If Utility.IsEmptyValue(s) Then Return Nothing
+        Dim as_ As String() = s.Split(SEPARATOR)
+        Dim Description, Message, Note As String
+        If as_.Length >= 2 Then
+            Description = as_(0)
+            Message = as_(1)
+            If as_.Length >= 3 Then
+                Note = as_(2)
+            Else
+                Note = String.Empty
+            End If
+            Description = Description.Replace("\n", Chars.LineFeed)
+            Description = Description.Replace("\r", Chars.Return)
+            Description = Description.Replace("\\", "\")
+            Message = Message.Replace("\n", Chars.LineFeed)
+            Message = Message.Replace("\r", Chars.Return)
+            Message = Message.Replace("\\", "\")
+            Note = Note.Replace("\n", Chars.LineFeed)
+            Note = Note.Replace("\r", Chars.Return)
+            Note = Note.Replace("\\", "\")
+            Return New SMS(Description, Message, Note)
+        Else
+            Return Nothing
+        End If
+    End Function
+
+    Public Function CompareTo(ByVal other As SMS) As Integer Implements System.IComparable(Of SMS).CompareTo
+        ' Orders by description using String.CompareTo; other must not be Nothing.
+        Return sDescription.CompareTo(other.Description)
+    End Function
+
+End Class
