@@ -95,7 +95,7 @@ Public Class AdINISettings
 		End Property
 
 		'La chiave numero 'n'
-		Default Public ReadOnly Property Key(ByVal n As Integer) As String
+		Public ReadOnly Property Key(ByVal n As Integer) As String
 			Get
 				If (n < 0) OrElse (n >= nItemsCount) Then Return Nothing
 				Return aKeys(n)
@@ -151,7 +151,7 @@ Public Class AdINISettings
 		End Sub
 
 		'Accedi ad una chiave per nome
-		Public ReadOnly Property Item(ByVal Key As String, ByVal [Default] As String) As String
+		Default Public ReadOnly Property Item(ByVal Key As String, ByVal [Default] As String) As String
 			Get
 				For n As Integer = 0 To nItemsCount - 1
 					If String.Compare(aKeys(n), Key, True) = 0 Then
@@ -163,7 +163,7 @@ Public Class AdINISettings
 			End Get
 		End Property
 
-		Public Property Item(ByVal Key As String) As String
+		Default Public Property Item(ByVal Key As String) As String
 			Get
 				Return Me.Item(Key, "")
 			End Get

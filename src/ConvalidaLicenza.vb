@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 Public Class ConvalidaLicenza
 
-    Public Shared Function ConvalidaLicenza() As Boolean
+    Public Shared Function Verifica() As Boolean
 
         Dim licenseKey As String = Convert.ToString(AppRegistryKey.GetValue("License_Key5", String.Empty))
         Dim SerialNumber As String = Convert.ToString(AppRegistryKey.GetValue("SerialNumber5", String.Empty))

@@ -32,9 +32,32 @@ Public Class Main                                                           'COD
     Public Shared SostaMinTime() As TimeSpan
     Public Shared tsNewTrackMinTime As TimeSpan
 
+    ''' <summary>
+    ''' Avvio del programma: apre la chiave del registro, imposta i valori condivisi e avvia la
+    ''' form principale, che carica lingua, licenza, porta, SMS, contatti e operazioni pianificate.
+    ''' </summary>
+    Public Shared Sub Main()
+        AppRegistryKey = Registry.CurrentUser.CreateSubKey("Software\" & Config.AppName)
+
+        Google_TrackIcon_Start = 64 + 9
+        Google_TrackIcon_Default = 128 + 56
+        Google_TrackIcon_Stop = 64 + 7
+        Google_TrackIcon_End = 64 + 8
+        Google_TrackWidth = 4
+        Google_TrackColor = Color.Blue
+        Google_TrackIconRef = "http://maps.google.com/mapfiles/kml/pal{0}/icon{1}.png"
+
+        SostaMaxDistance = 0.1
+        SostaMaxSpeed = 3
+        SostaMinTime = New TimeSpan() {New TimeSpan(0, 5, 0), New TimeSpan(0, 15, 0), New TimeSpan(0, 30, 0)}
+        tsNewTrackMinTime = New TimeSpan(1, 0, 0)
+
+        Application.Run(New frmMain)
+    End Sub
+
 #Region " SMS "
 
-    Private Shared nCurrentSostaMinTime As Integer
+    Private Shared nCurrentSostaMinTime As Integer = -1
 
     ''' <summary>
     ''' A negative cached value means "not loaded yet". The registry default is 0.
@@ -127,7 +150,7 @@ Public Class Main                                                           'COD
     End Property
 
     Private Shared blnSaveSMSError As Boolean
-    Private Shared blnSaveSMSErrorFirst As Boolean
+    Private Shared blnSaveSMSErrorFirst As Boolean = True
 
     ''' <summary>
     ''' blnSaveSMSErrorFirst gates the single registry read. The value is stored as 1 or 0, and any
@@ -180,7 +203,7 @@ Public Class Main                                                           'COD
 #Region " GMT "
 
     Private Shared nGMT_Correction As Integer
-    Private Shared blnSaveGMT_CorrectionFirst As Boolean
+    Private Shared blnSaveGMT_CorrectionFirst As Boolean = True
 
     Public Shared Property GMT_Correction() As Integer
         Get

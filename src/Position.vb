@@ -288,4 +288,42 @@ Public Class PositionCollection
     Public Sub Sort(comparer As IComparer(Of Position))
         aList.Sort(comparer)
     End Sub
+
+    ''' <summary>
+    ''' On sorted positions: marks where routes start and end (a gap over Main.tsNewTrackMinTime
+    ''' ends one and starts the next), and joins the points of each stop (within
+    ''' Main.SostaMaxDistance km of its first point, not faster than Main.SostaMaxSpeed knots,
+    ''' lasting at least MinTime) into its first point, which then runs from DataOra to DataOra2.
+    ''' </summary>
+    Public Sub CalcSoste(ByVal MinTime As TimeSpan)
+        For i As Integer = 0 To aList.Count - 1
+            aList(i).PositionType = Position.enumPositionType.Normale
+            If i = 0 OrElse IsNewTrack(i) Then aList(i).PositionType = Position.enumPositionType.InizioPercorso
+            If i = aList.Count - 1 OrElse IsNewTrack(i + 1) Then aList(i).PositionType = aList(i).PositionType Or Position.enumPositionType.FinePercorso
+        Next
+
+        Dim nStart As Integer = 0
+        Do While nStart < aList.Count
+            Dim oStart As Position = aList(nStart)
+            Dim nEnd As Integer = nStart
+            ' A speed that is not known (NaN) does not count as moving.
+            If Not oStart.Velocita > Main.SostaMaxSpeed Then
+                Do While nEnd + 1 < aList.Count AndAlso Not IsNewTrack(nEnd + 1) _
+                AndAlso Not aList(nEnd + 1).Velocita > Main.SostaMaxSpeed _
+                AndAlso NMEA.Distance2P(oStart, aList(nEnd + 1)) <= Main.SostaMaxDistance
+                    nEnd += 1
+                Loop
+            End If
+            If nEnd > nStart AndAlso aList(nEnd).DataOra.Subtract(oStart.DataOra) >= MinTime Then
+                oStart.DataOra2 = aList(nEnd).DataOra
+                oStart.PositionType = oStart.PositionType Or Position.enumPositionType.Sosta Or aList(nEnd).PositionType
+                aList.RemoveRange(nStart + 1, nEnd - nStart)
+            End If
+            nStart += 1
+        Loop
+    End Sub
+
+    Private Function IsNewTrack(ByVal index As Integer) As Boolean
+        Return aList(index).DataOra.Subtract(aList(index - 1).DataOra) > Main.tsNewTrackMinTime
+    End Function
 End Class

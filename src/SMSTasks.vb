@@ -284,6 +284,28 @@ Partial Public Class SMSTask
             .Item("Step") = nStep.ToString
         End With
     End Sub
+    ''' <summary>
+    ''' Reads back what SaveToINISection writes. A section without keys gives Nothing.
+    ''' </summary>
+    Public Shared Function FromINISection(ByVal oINISection As AdINISettings.INISection) As SMSTask
+        If oINISection.Count = 0 Then Return Nothing
+        Dim oTask As New SMSTask
+        With oINISection
+            oTask.blnActive = (.Item("Active", "0") = "1")
+            oTask.tsTime = New TimeSpan(Convert.ToInt64(.Item("Time", "0")))
+            oTask.sDescription = .Item("Description")
+            oTask.oRecipient = Contact.FromString(.Item("Recipient"))
+            oTask.oSMS = SMS.FromString(.Item("Message"))
+            oTask.nTaskType = CType(Convert.ToInt32(.Item("TaskType", "0")), enumTaskType)
+            oTask.nMaxIterations = Convert.ToInt32(.Item("MaxIterations", "0"))
+            oTask.nCurrentIteration = Convert.ToInt32(.Item("CurrentIteration", "0"))
+            oTask.nLastStep = Convert.ToInt32(.Item("LastStep", "0"))
+            oTask.bEnabledWeekDays = Convert.ToByte(.Item("EnabledWeekDays", "0"))
+            oTask.nDayOfMonth = Convert.ToInt32(.Item("DayOfMonth", "0"))
+            oTask.nStep = Convert.ToInt32(.Item("Step", "0"))
+        End With
+        Return oTask
+    End Function
 End Class
 
 Public Class SMSTasks

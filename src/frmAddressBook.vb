@@ -260,7 +260,7 @@ Public Class frmAddressBook
         mnuMenuCut.Enabled = (Not oTB Is Nothing) AndAlso (oTB.SelectionLength > 0)
         mnuMenuCopy.Enabled = (Not oTB Is Nothing) AndAlso (oTB.SelectionLength > 0)
         ' Paste is offered only when the clipboard holds text.
-        mnuMenuPaste.Enabled = (Not oTB Is Nothing) AndAlso (Clipboard.GetDataObject().GetDataPresent(DataFormats.StringFormat, False))
+        mnuMenuPaste.Enabled = (Not oTB Is Nothing) AndAlso (Clipboard.ContainsText())
         '
     End Sub
     '

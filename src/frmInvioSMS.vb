@@ -448,7 +448,7 @@ Partial Public Class frmInvioSMS
         Me.mnuMenuCut.Enabled = Not (focusedText Is Nothing) AndAlso focusedText.SelectionLength > 0
         Me.mnuMenuCopy.Enabled = Not (focusedText Is Nothing) AndAlso focusedText.SelectionLength > 0
         ' Paste is enabled only when the clipboard holds string data.
-        Me.mnuMenuPaste.Enabled = Not (focusedText Is Nothing) AndAlso Clipboard.GetDataObject().GetDataPresent(DataFormats.StringFormat, False)
+        Me.mnuMenuPaste.Enabled = Not (focusedText Is Nothing) AndAlso Clipboard.ContainsText()
 
         ' Una pianificazione ha senso solo se ...
         mnuMenuTasks.Enabled = (aSMSs.Count > 0 AndAlso Main.aMRContacts.Count > 0) ' ... vi sono messaggi nella lista e contatti a cui poterli inviare

@@ -72,7 +72,7 @@ Partial Public Class frmLanguage
                 Dim s As String
 
                 With New AdINISettings(fi.FullName, "GENERAL")
-                    With .Item("GENERAL")
+                    With .Section("GENERAL")
                         Const defaultValue As String = ""
                         ' IDs are trimmed and upper-cased, so they are compared as "ITA" and not
                         ' "ita".

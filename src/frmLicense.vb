@@ -66,7 +66,7 @@ Public Class frmLicense
         Me.mnuMenuCut.Enabled = (Not txtCurrent Is Nothing AndAlso txtCurrent.SelectionLength > 0)
         Me.mnuMenuCopy.Enabled = (Not txtCurrent Is Nothing AndAlso txtCurrent.SelectionLength > 0)
         ' Paste is offered only when the clipboard holds text.
-        Me.mnuMenuPaste.Enabled = (Not txtCurrent Is Nothing AndAlso Clipboard.GetDataObject.GetDataPresent(DataFormats.StringFormat, False))
+        Me.mnuMenuPaste.Enabled = (Not txtCurrent Is Nothing AndAlso Clipboard.ContainsText())
     End Sub
 
     Private Sub mnuCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCancel.Click

@@ -27,6 +27,8 @@ Public Class frmMain
   ''' reaches a closing form. Either object may be Nothing if Load returned early.
   ''' </summary>
   Private Sub frmMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    ' Application.Exit below closes this form again: the second call has nothing left to do.
+    If Me.blnFormClosing Then Return
     Me.blnFormClosing = True
 
     If Not Main.oVirtualPort Is Nothing Then

@@ -311,7 +311,7 @@ Public Class frmSMSTask
                         ' tagged "0", matching DayOfWeek.Sunday. Monday to Saturday are 1 to 6.
                         nDay = Integer.Parse(Convert.ToString(oItem.Tag))
 
-                        oItem.Checked = oSelectedTask.Item(nDay)
+                        oItem.Checked = oSelectedTask.WeekDayEnabled(nDay)
 
                     Next
 
