@@ -15,7 +15,7 @@ Partial Public Class SMSTask
     Private oSMS As SMS
     Private bEnabledWeekDays As Byte
     Private nDayOfMonth As Integer
-    Private nStep As Integer
+    Private nStep As Integer = 1
     Private nLastStep As Integer
     Private nMaxIterations As Integer
     Private nCurrentIteration As Integer

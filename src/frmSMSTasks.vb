@@ -22,6 +22,7 @@ Public Class frmSMSTasks
     End Sub
 
     Private Sub frmSMSTasks_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        SetLanguage()
 
         With lstTasks
 
