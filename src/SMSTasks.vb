@@ -236,7 +236,7 @@ Partial Public Class SMSTask
                 Case Else
                     Dim tsNow As TimeSpan = New TimeSpan(dtNow.Hour, dtNow.Minute, dtNow.Second)
                     nTimeToStart = Convert.ToInt32(tsTime.TotalMilliseconds - tsNow.TotalMilliseconds)
-                    If nTimeToStart < 0 Then nTimeToStart += MILLISEC_DAY
+                    If nTimeToStart <= 0 Then nTimeToStart += MILLISEC_DAY
             End Select
         Else
             ' Dovendo ancora inviare l'SMS, ritento in seguito.
