@@ -57,7 +57,7 @@ Partial Public Class frmLanguage
             Dim languageFiles() As FileInfo
             Try
                 Dim directoryInfo As New DirectoryInfo(Utility.ApplicationPath())
-                languageFiles = directoryInfo.GetFiles("Language_???.cfg")
+                languageFiles = directoryInfo.GetFiles("Language_???.CFG")
             Catch ex As Exception
                 ' If the folder cannot be read, the list falls back to Italian only.
                 languageFiles = New FileInfo() {}
