@@ -302,7 +302,7 @@ Partial Public Class SMSTask
             oTask.nLastStep = Convert.ToInt32(.Item("LastStep", "0"))
             oTask.bEnabledWeekDays = Convert.ToByte(.Item("EnabledWeekDays", "0"))
             oTask.nDayOfMonth = Convert.ToInt32(.Item("DayOfMonth", "0"))
-            oTask.nStep = Convert.ToInt32(.Item("Step", "0"))
+            oTask.nStep = Convert.ToInt32(.Item("Step", "1"))
         End With
         Return oTask
     End Function
