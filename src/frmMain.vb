@@ -85,7 +85,7 @@ Public Class frmMain
 
     ' If verification fails, the form closes before the port or SMS objects exist.
     If Not ConvalidaLicenza.Verifica() Then
-      Me.Close()
+      Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
       Return
     End If
 
@@ -99,7 +99,7 @@ Public Class frmMain
       AddHandler Main.oSMS2GPS.SMSReceived, AddressOf oSMS2GPS_SMSReceived
     Catch exp As System.Exception
       System.Windows.Forms.MessageBox.Show(exp.Message, Config.AppName, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-      Me.Close()
+      Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
       Return
     End Try
 
