@@ -168,6 +168,7 @@ Partial Public Class SMSTask
         ' an iteration.
         If nMaxIterations > 0 AndAlso nCurrentIteration > nMaxIterations Then
             [Stop]()
+            aSMSTasks.Save()
             Return
         End If
         Dim bToBeSent As Boolean = False

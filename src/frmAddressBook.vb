@@ -318,7 +318,7 @@ Public Class frmAddressBook
             Exit Sub
         End If
         '
-        If Not oTB.ReadOnly AndAlso oTB.Enabled Then oTB.SelectedText = Convert.ToString(Clipboard.GetDataObject().GetData(DataFormats.StringFormat, False))
+        If Not oTB.ReadOnly AndAlso oTB.Enabled Then oTB.SelectedText = Clipboard.GetText()
         '
     End Sub
     '

@@ -433,7 +433,7 @@ Partial Public Class frmInvioSMS
         End If
         If (Not (focusedText Is Nothing)) Then
             If (focusedText.ReadOnly = False AndAlso focusedText.Enabled = True) Then
-                focusedText.SelectedText = Convert.ToString(Clipboard.GetDataObject().GetData(DataFormats.StringFormat, False))
+                focusedText.SelectedText = Clipboard.GetText()
             End If
         End If
     End Sub
@@ -505,9 +505,6 @@ Partial Public Class frmInvioSMS
                 ' Crea le directory per l'SMSs
                 Try
                     IO.Directory.CreateDirectory(SMSs.DataFolder(sGroupName))
-                    ' aSMSs is replaced before the selection changes, so the change handler
-                    ' compares against the new group.
-                    aSMSs = New SMSs(sGroupName)
                     cmbGroup.SelectedIndex = cmbGroup.Items.Add(sGroupName)
                     SetMenu()
                 Catch ex As Exception
@@ -529,6 +526,8 @@ Partial Public Class frmInvioSMS
             Dim nCurrentSelectedGroupIndex As Integer = Me.cmbGroup.SelectedIndex
             ' Removing the selected entry shifts later groups down. The clamp makes deleting the
             ' last group fall back to the previous one, or to index 0 when no groups remain.
+            ' Removing it leaves no group selected: the change handler has nothing to load then.
+            nLastSelectedSMSsIndex = -1
             Me.cmbGroup.Items.RemoveAt(nCurrentSelectedGroupIndex)
             If (nCurrentSelectedGroupIndex >= Me.cmbGroup.Items.Count) Then
                 nCurrentSelectedGroupIndex = Me.cmbGroup.Items.Count - 1

@@ -95,7 +95,7 @@ Public Class frmLicense
         Dim txtCurrent As TextBox = Nothing
         If Me.txtSerialNumber.Focused Then txtCurrent = Me.txtSerialNumber
         If Not txtCurrent Is Nothing Then
-            If Not txtCurrent.ReadOnly AndAlso txtCurrent.Enabled Then txtCurrent.SelectedText = Convert.ToString(Clipboard.GetDataObject.GetData(DataFormats.StringFormat, False))
+            If Not txtCurrent.ReadOnly AndAlso txtCurrent.Enabled Then txtCurrent.SelectedText = Clipboard.GetText()
         End If
     End Sub
 

@@ -273,13 +273,13 @@ Public Class frmSMSTask
             Me.txtDescription.Text = oSelectedTask.Description
 
             If oSelectedTask.SMS Is Nothing Then
-                Me.cmbMessage.Text = String.Empty
+                Me.cmbMessage.SelectedIndex = -1
             Else
                 Me.cmbMessage.Text = oSelectedTask.SMS.Description
             End If
 
             If oSelectedTask.Recipient Is Nothing Then
-                Me.cmbRecipient.Text = String.Empty
+                Me.cmbRecipient.SelectedIndex = -1
             Else
                 Me.cmbRecipient.Text = oSelectedTask.Recipient.Name & " (" & oSelectedTask.Recipient.PhoneNumber & ")"
             End If

@@ -52,7 +52,7 @@ Public Class frmSMSTasks
     ''' A running task can only be stopped. Delete, start and modify are enabled only for a stopped
     ''' task, and everything is disabled with no selection.
     ''' </summary>
-    Private Sub SetMenu()
+    Private Sub SetMenu() Handles lstTasks.SelectedIndexChanged
 
         If lstTasks.SelectedIndex < 0 Then
             mnuMenuDelete.Enabled = False

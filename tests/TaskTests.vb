@@ -81,6 +81,22 @@ Public Class TaskTests
     End Sub
 
     <Fact>
+    Public Sub ATaskRunToItsMaximumIsSavedStoppedAndIsNotStartedAgain()
+        Dim oTask As SMSTask = NewTask("Una volta", SMSTask.enumTaskType.EveryMinute)
+        oTask.MaxIterations = 1
+        Main.aSMSTasks.Add(oTask)
+        oTask.Start()
+        Main.aSMSTasks.Save()
+        Dim nSent As Integer = TestEnv.Outbox().Length
+
+        ' Sent at the first minute, stopped and saved at the second.
+        Threading.Thread.Sleep(122000)
+        Assert.False(oTask.Active)
+        Assert.Equal(nSent + 1, TestEnv.Outbox().Length)
+        Assert.False(Find(New SMSTasks(), "Una volta").Active)
+    End Sub
+
+    <Fact>
     Public Sub TheSavedMessagesOfADeviceAreKeptSortedOneADescription()
         Dim aSMSs As New SMSs("TK102")
         aSMSs.Add(New SMS("Posizione", "G123456#", "una" & vbLf & "nota"))
