@@ -77,7 +77,6 @@ Public Class frmMain
     ' Load the saved language before SetLanguage. If the registry has no value, the current Lingua
     ' is kept.
     Language.Lingua = Convert.ToString(Main.AppRegistryKey.GetValue("Lingua", Language.Lingua))
-    Me.SetLanguage()
 
 
     Me.txtLog.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
@@ -88,6 +87,8 @@ Public Class frmMain
       Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
       Return
     End If
+    ' After the licence dialog, whose menu may have chosen another language.
+    Me.SetLanguage()
 
     Me.mnuMenu.MenuItems.Remove(Me.mnuMenuTest)
 

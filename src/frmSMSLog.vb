@@ -633,21 +633,20 @@ Public Class frmSMSLog
       oCur = oTemp
     End While
 
+    oTemp = oCur.Previous
     While (True)
-      oCur.Delete()
-      ' HasNext and Next are read from the SMS just deleted, so Delete must leave its links
-      ' readable. The same holds for the reads on the deleted current SMS below.
-      If (oCur.HasNext = False) Then Exit While
+      ' Next is read before Delete: a deleted SMS has no place left in the log to read it from.
       oNext = oCur.Next
+      oCur.Delete()
       If (oNext Is Nothing) Then Exit While
       If (oNext.DataOra.Date.Equals(dtLast) = False) Then Exit While
       oCur = oNext
     End While
 
-    ' After deletion the newer neighbour is shown, the older one if there is none, and Nothing if
-    ' the log is now empty.
-    oCur = Me.oCurrentSMS.Next
-    If (oCur Is Nothing) Then oCur = Me.oCurrentSMS.Previous
+    ' After deletion the SMS that follows that date is shown, the one before it if there is none,
+    ' and Nothing if the log is now empty.
+    oCur = oNext
+    If (oCur Is Nothing) Then oCur = oTemp
     Me.oCurrentSMS = oCur
     Me.SetMenu()
   End Sub
