@@ -9,18 +9,20 @@ Imports System.IO
 Public Class frmBrowseForFolder
 
 	Private blnTreeInitialized As Boolean = False
+	Private sSelectedPath As String
 
 	Public Sub New()
 		InitializeComponent()
 	End Sub
 
 	''' <summary>
-	''' Returns Nothing with no selection. Setting walks the path segment by segment,
+	''' Returns the folder confirmed with OK once the tree has lost its selection, as it does when
+	''' the dialog closes, and Nothing with neither. Setting walks the path segment by segment,
 	''' case-insensitively, and selects the deepest folder matched.
 	''' </summary>
 	Public Property SelectedPath() As String
 		Get
-			If (trvFolders.SelectedNode Is Nothing) Then Return Nothing
+			If (trvFolders.SelectedNode Is Nothing) Then Return sSelectedPath
 			Dim oInfo As DirectoryInfo = CType(trvFolders.SelectedNode.Tag, DirectoryInfo)
 			Return oInfo.FullName
 		End Get
@@ -35,11 +37,11 @@ Public Class frmBrowseForFolder
 
 			lngPos = 0
 			tnNode = trvFolders.Nodes(0)
-			' The first character is skipped as the leading "\"; a trailing "\" ends the loop
-			' without an empty segment. Example: "\Storage Card\GPS" finds "Storage Card", then
-			' "GPS".
+			' The first character is skipped as the leading "\" (or "/"); a trailing one ends the
+			' loop without an empty segment. Example: "\Storage Card\GPS" finds "Storage Card",
+			' then "GPS".
 			While lngPos < (Value.Length - 1)
-				lngNext = Value.IndexOf("\"c, lngPos + 1)
+				lngNext = Value.IndexOfAny(New Char() {"\"c, "/"c}, lngPos + 1)
 				If (lngNext < 0) Then
 					lngNext = Value.Length
 				End If
@@ -70,6 +72,7 @@ Public Class frmBrowseForFolder
 	End Sub
 
 	Private Sub mnuOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuOK.Click
+		sSelectedPath = SelectedPath
 		Me.DialogResult = DialogResult.OK
 		Me.Close()
 	End Sub
@@ -95,6 +98,7 @@ Public Class frmBrowseForFolder
 		' The placeholder becomes the first real child.
 		e.Node.Nodes(0).Text = idsChildren(0).Name
 		e.Node.Nodes(0).Tag = idsChildren(0)
+		e.Node.Nodes(0).Nodes.Add(".")
 		For iChild = 1 To idsChildren.Length - 1
 			tnNew = e.Node.Nodes.Add(idsChildren(iChild).Name)
 			tnNew.Tag = idsChildren(iChild)
