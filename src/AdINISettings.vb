@@ -137,7 +137,7 @@ Public Class AdINISettings
 
 		'Rimuovi la chiave 'Key'
 		Public Sub Remove(ByVal Key As String)
-			For n As Integer = 0 To nItemsCount - 1
+			For n As Integer = nItemsCount - 1 To 0 Step -1
 				If String.Compare(aKeys(n), Key, True) = 0 Then
 					Me.nItemsCount -= 1
 					If n < Me.nItemsCount Then
@@ -220,9 +220,6 @@ Public Class AdINISettings
 		Dim fs As New System.IO.FileStream(sFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
 		Dim sr As New System.IO.StreamReader(fs, True)
 		Dim oCurrent As INISection = Nothing
-		' Remembered so that Save without an encoding writes the file back in it. When no file was
-		' read it stays Nothing, and Save then falls back to UTF-16.
-		oCurrentEncoding = sr.CurrentEncoding
 
 		Do
 			Dim s As String = sr.ReadLine()
@@ -261,6 +258,10 @@ Public Class AdINISettings
 				End If
 			End If
 		Loop While True
+		' Remembered so that Save without an encoding writes the file back in it. Read once the
+		' reader has looked at the byte order mark; when no file was read it stays Nothing, and
+		' Save then falls back to UTF-16.
+		oCurrentEncoding = sr.CurrentEncoding
 
 		sr = Nothing
 		fs.Close()

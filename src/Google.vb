@@ -42,7 +42,7 @@ Public Class Google
             .WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
             .WriteLine("<kml xmlns=""http://earth.google.com/kml/2.1"">")
             .WriteLine("    <Document>")
-            .WriteLine("        <name>" & VehicleName & "</name>")
+            .WriteLine("        <name>" & System.Security.SecurityElement.Escape(VehicleName) & "</name>")
             .WriteLine("        <visibility>1</visibility>")
 
             .WriteLine("        <Style id=""icon_Default"">")
@@ -180,7 +180,7 @@ Public Class Google
             .WriteLine("            <name>" & Language.LRS(146, "Percorso") & "</name>")
             'Metti il tratto
             .WriteLine("            <Placemark>")
-            .WriteLine("                <name>" & Language.LRS(147, "Percorso del veicolo") & " " & VehicleName & "</name>")
+            .WriteLine("                <name>" & Language.LRS(147, "Percorso del veicolo") & " " & System.Security.SecurityElement.Escape(VehicleName) & "</name>")
             .WriteLine("                <Style>")
             .WriteLine("                    <LineStyle>")
             .WriteLine("                        <color>" & sColor & "</color>")
@@ -209,8 +209,9 @@ Public Class Google
                         nLunghezza += NMEA.Distance2P(Positions.Item(nPercorsoCorrente), Positions.Item(nPercorsoCorrente - 1))
                     End If
                     ' KML wants longitude before latitude. InvariantCulture keeps the decimal
-                    ' point a "." on any locale, since "," separates the values.
-                    sw.WriteLine("                        " & .Longitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .Latitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .Altitudine.ToString(System.Globalization.CultureInfo.InvariantCulture))
+                    ' point a "." on any locale, since "," separates the values. A missing
+                    ' altitude (NaN) is written as 0, the ground the track is clamped to.
+                    sw.WriteLine("                        " & .Longitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .Latitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & If(Double.IsNaN(.Altitudine), 0d, .Altitudine).ToString(System.Globalization.CultureInfo.InvariantCulture))
                 End With
             Next
 
@@ -306,7 +307,7 @@ Public Class Google
                     sw.WriteLine("                <styleUrl>#" & sStyleUrl & "</styleUrl>")
                     sw.WriteLine("                <Point>")
                     sw.WriteLine("                    <coordinates>")
-                    sw.WriteLine("                        " & .Longitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .Latitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .Altitudine.ToString(System.Globalization.CultureInfo.InvariantCulture))
+                    sw.WriteLine("                        " & .Longitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .Latitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & If(Double.IsNaN(.Altitudine), 0d, .Altitudine).ToString(System.Globalization.CultureInfo.InvariantCulture))
                     sw.WriteLine("                    </coordinates>")
                     sw.WriteLine("                </Point>")
                     sw.WriteLine("            </Placemark>")

@@ -106,12 +106,13 @@ Public Class NMEA
     End Function
 
     Public Shared Function DateTimeToNMEADateTime(d As DateTime) As String
-        ' Writes "yyMMdd,HHmmss".
-        Return d.ToString("yyMMdd") & "," & d.ToString("HHmmss")
+        ' Writes "ddMMyy,HHmmss", the NMEA order that NMEADateTimeToDateTime reads.
+        Return d.ToString("ddMMyy") & "," & d.ToString("HHmmss")
     End Function
 
     Public Shared Function NMEADateTimeToDateTime(sDate As String, sTime As String) As Date
-        If sDate.Trim.Length = 0 Then sDate = "000000"
+        ' A missing date reads as 1 January 2000, a missing time as midnight.
+        If sDate.Trim.Length = 0 Then sDate = "010100"
         If sTime.Trim.Length = 0 Then sTime = "000000"
         ' Takes the date as ddMMyy and the time as HHmmss, and reassembles them as MM/dd/yy
         ' HH:mm:ss for the invariant culture. Any characters after the sixth in the time stay
@@ -409,7 +410,7 @@ Public Class NMEA
         ElseIf ((la2 < la1) AndAlso (lo2 < lo1)) Then
             theta_degrees = (180 - theta_degrees)
 
-        ElseIf ((la2 > la1) AndAlso (lo2 < lo1)) Then
+        ElseIf ((la2 >= la1) AndAlso (lo2 < lo1)) Then
             theta_degrees += 360
         End If
 

@@ -51,8 +51,10 @@ Public Class Position
         If Not Me.DataOra2.Equals(other.DataOra2) Then Return False
         If Math.Abs(Me.Longitudine - other.Longitudine) >= 0.00001 Then Return False
         If Math.Abs(Me.Latitudine - other.Latitudine) >= 0.00001 Then Return False
+        If Double.IsNaN(Velocita) <> Double.IsNaN(other.Velocita) Then Return False
         If Math.Abs(Me.Velocita - other.Velocita) >= 0.1 Then Return False
         If Math.Abs(Me.Altitudine - other.Altitudine) >= 0.1 Then Return False
+        If Double.IsNaN(Batteria) <> Double.IsNaN(other.Batteria) Then Return False
         If Math.Abs(Me.Batteria - other.Batteria) >= 0.1 Then Return False
         If Not Me.AlimentazioneEsterna = other.AlimentazioneEsterna Then Return False
         If Not Me.Track.Equals(other.Track) Then Return False

@@ -1,6 +1,6 @@
 ''' <summary>
-''' A message template held as one line of text: fields are joined by SEPARATOR, and backslash, LF
-''' and CR are escaped as \\, \n and \r.
+''' A message template held as one line of text: fields are joined by SEPARATOR, and backslash, LF,
+''' CR and SEPARATOR are escaped as \\, \n, \r and \p.
 ''' </summary>
 Public Class SMS
     Implements System.IComparable(Of SMS)
@@ -36,10 +36,9 @@ Public Class SMS
     End Property
 
     Public Overrides Function ToString() As String
-        Dim s As String = sDescription & SEPARATOR & sMessage & SEPARATOR & sNote
-        ' Backslashes are escaped first; otherwise the backslashes added for \n and \r would be
-        ' doubled as well.
-        s = s.Replace("\", "\\")
+        ' Backslashes are escaped first; otherwise the backslashes added for \p, \n and \r would
+        ' be doubled as well. SEPARATOR is escaped within each field, before the fields are joined.
+        Dim s As String = sDescription.Replace("\", "\\").Replace(SEPARATOR, "\p") & SEPARATOR & sMessage.Replace("\", "\\").Replace(SEPARATOR, "\p") & SEPARATOR & sNote.Replace("\", "\\").Replace(SEPARATOR, "\p")
         s = s.Replace(Chars.LineFeed, "\n")
         s = s.Replace(Chars.Return, "\r")
         Return s
@@ -59,19 +58,23 @@ Public Class SMS
             Else
                 Note = String.Empty
             End If
-            Description = Description.Replace("\n", Chars.LineFeed)
-            Description = Description.Replace("\r", Chars.Return)
-            Description = Description.Replace("\\", "\")
-            Message = Message.Replace("\n", Chars.LineFeed)
-            Message = Message.Replace("\r", Chars.Return)
-            Message = Message.Replace("\\", "\")
-            Note = Note.Replace("\n", Chars.LineFeed)
-            Note = Note.Replace("\r", Chars.Return)
-            Note = Note.Replace("\\", "\")
+            ' Read left to right, so the second "\" of an escaped backslash never starts a \n or \r.
+            Description = System.Text.RegularExpressions.Regex.Replace(Description, "\\[\\nrp]", AddressOf Unescape)
+            Message = System.Text.RegularExpressions.Regex.Replace(Message, "\\[\\nrp]", AddressOf Unescape)
+            Note = System.Text.RegularExpressions.Regex.Replace(Note, "\\[\\nrp]", AddressOf Unescape)
             Return New SMS(Description, Message, Note)
         Else
             Return Nothing
         End If
+    End Function
+
+    Private Shared Function Unescape(ByVal oMatch As System.Text.RegularExpressions.Match) As String
+        Select Case oMatch.Value
+            Case "\n" : Return Chars.LineFeed
+            Case "\r" : Return Chars.Return
+            Case "\p" : Return SEPARATOR
+            Case Else : Return "\"
+        End Select
     End Function
 
     Public Function CompareTo(ByVal other As SMS) As Integer Implements System.IComparable(Of SMS).CompareTo

@@ -101,6 +101,7 @@ Public Class SMS2GPS
         WAV_FILE_GEOFENCING_OUT = Path.Combine(Utility.ApplicationPath(), "geofencing_out.wav")
         WAV_FILE_SLEEPMODE = Path.Combine(Utility.ApplicationPath(), "sleep.wav")
         WAV_FILE_FALLING = Path.Combine(Utility.ApplicationPath(), "falling.wav")
+        WAV_FILE_INPUT = Path.Combine(Utility.ApplicationPath(), "input.wav")
 
         ' Indexes below Config.FirstGenericIndex can be moved to the front after a successful
         ' match; later entries keep their place.
@@ -785,7 +786,7 @@ Public Class SMS2GPS
                     End If
                     ' One file per message, named from the local time to the second and the
                     ' sender.
-                    Dim sw As New IO.StreamWriter(Path.Combine(dirpath.FullName, "SMSError_" & DateTime.Now.ToString("yyMMddHHmmss").ToString & "_" & Sender & ".txt"), False, Encoding.ASCII)
+                    Dim sw As New IO.StreamWriter(Path.Combine(dirpath.FullName, "SMSError_" & DateTime.Now.ToString("yyMMddHHmmss").ToString & "_" & Sender & ".txt"), False, Encoding.UTF8)
                     sw.Write(Message)
                     sw.Flush()
                     sw.Close()
@@ -824,7 +825,7 @@ Public Class SMS2GPS
         End If
         Dim sMessage As String = Message
         sMessage = sMessage.Replace(Chars.CRLF(), Chars.LineFeed())
-        sMessage = sMessage.Replace(Chars.Return(), Chars.CRLF())
+        sMessage = sMessage.Replace(Chars.Return(), Chars.LineFeed())
         sMessage = sMessage.Replace(Chars.LineFeed(), Chars.CRLF())
         sLog &= sMessage
     End Sub

@@ -73,7 +73,7 @@ Public Class SMSClient
     Dim oSMS As Microsoft.WindowsMobile.PocketOutlook.SmsMessage
 
     oSMS = CType(e.Message, Microsoft.WindowsMobile.PocketOutlook.SmsMessage)
-    OnSMSReceived(New SMSReceivedArgs(oSMS.Body, oSMS.From.Name))
+    OnSMSReceived(New SMSReceivedArgs(oSMS.Body, oSMS.From.Address))
   End Sub
 
   Protected Overridable Sub OnSMSReceived(ByVal e As SMSReceivedArgs)

@@ -126,8 +126,9 @@ Partial Public Class SMSTask
         Else
             tmrTask.Stop()
         End If
-        ' Both counters restart from zero on every Start, including the Start made for active
-        ' tasks when the list is loaded.
+        ' The iteration count restarts from zero on every Start, including the Start made for
+        ' active tasks when the list is loaded. The step position restarts only for a task that
+        ' was stopped, so an active task loaded from the list resumes its cycle.
         nCurrentIteration = 0
         Select Case nTaskType
             Case enumTaskType.EveryHour
@@ -144,8 +145,8 @@ Partial Public Class SMSTask
                 If nTimeToStart < 0 Then nTimeToStart += MILLISEC_DAY
         End Select
         tmrTask.Interval = nTimeToStart
+        If Not blnActive Then nLastStep = 0
         blnActive = True
-        nLastStep = 0
         tmrTask.Start()
     End Sub
     ' Integer MaxIterations.
@@ -174,6 +175,7 @@ Partial Public Class SMSTask
         Dim bToBeSent As Boolean = False
         Dim bSaveToFile As Boolean = False
         Dim bSent As Boolean = False
+        Dim nStepBefore As Integer = nLastStep
         Select Case nTaskType
             Case enumTaskType.EveryDay, enumTaskType.EveryHour, enumTaskType.EveryMinute
                 ' The counter advances before the test, so with Step 3 the task sends on the 3rd,
@@ -225,6 +227,8 @@ Partial Public Class SMSTask
             ' recipient or message is missing, bSent stays False and the retry path is taken.
             bSent = True
         End If
+        ' A send that failed is retried from the same step position, so the retry sends it.
+        If Not bSent Then nLastStep = nStepBefore
         If bSaveToFile Then aSMSTasks.Save()
         Dim dtNow As DateTime = DateTime.Now
         Dim nTimeToStart As Integer

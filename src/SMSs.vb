@@ -82,8 +82,8 @@ Public Class SMSs
     SyncLock Me
       System.IO.File.Delete(DataFile)
       ' Directory.Delete without recursion throws if the folder holds anything besides sms.txt.
-      ' For a blank name this is the application data folder.
-      System.IO.Directory.Delete(System.IO.Path.GetDirectoryName(DataFile))
+      ' For a blank name the folder is the application data folder, which is kept.
+      If sName.Trim.Length > 0 Then System.IO.Directory.Delete(System.IO.Path.GetDirectoryName(DataFile))
       Me.aList.Clear()
     End SyncLock
   End Sub
@@ -146,8 +146,9 @@ Public Class SMSs
     If nOldSMS >= 0 Then
       aList.RemoveAt(nOldSMS)
     End If
-    aList.Add(SMSItem)
-    ' Trimming runs before Sort, so it drops the last entries in the unsorted order.
+    aList.Insert(0, SMSItem)
+    ' Trimming runs before Sort, so it drops the last entries in the unsorted order; the new
+    ' entry stands first and is kept.
     Do While aList.Count > MAX_COUNT
       aList.RemoveAt(aList.Count - 1)
     Loop

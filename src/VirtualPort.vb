@@ -71,6 +71,7 @@ Public Class VirtualPort
         ' assigned. The new name is saved so the next start tries it first.
         If oVirtual Is Nothing OrElse Not oVirtual.DriverLoaded Then
             'Primo caricamento: fa scegliere automaticamente la prima COM disponobile
+            If oVirtual IsNot Nothing Then oVirtual.Dispose()
             oVirtual = New VirtualCOMPort(oVirtualComPortRootKey, VIRTUAL_COMPORT_DLL, sVirtualComPortFriendlyName)
             If oVirtual.DriverLoaded AndAlso Utility.IsFullValue(sPortName) AndAlso Not sPortName.Equals(oVirtual.PortName) Then
                 MessageBox.Show(Language.LRS(1, "Impossibile inizializzare la connessione sulla porta virtuale %1%CLa porta è stata riconfigurata come %2 .", sPortName, oVirtual.PortName), Config.AppName, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
@@ -198,6 +199,7 @@ Public Class VirtualPort
                     oSerial.Dispose()
                 End If
                 If oVirtual IsNot Nothing Then oVirtual.Dispose()
+                oVirtualComPortRootKey.Close()
             End If
         End If
         Me.disposedValue = True

@@ -8,15 +8,15 @@ Imports System.IO
 Namespace Global.Microsoft.WindowsMobile.PocketOutlook
 
     Public Class Recipient
-        Private sName As String
+        Private sAddress As String
 
-        Public Sub New(ByVal Name As String)
-            sName = Name
+        Public Sub New(ByVal Address As String)
+            sAddress = Address
         End Sub
 
-        Public ReadOnly Property Name() As String
+        Public ReadOnly Property Address() As String
             Get
-                Return sName
+                Return sAddress
             End Get
         End Property
     End Class
@@ -143,7 +143,7 @@ Namespace Global.Microsoft.WindowsMobile.PocketOutlook.MessageInterception
         End Sub
 
         Private Sub Deliver(ByVal oSMS As SmsMessage)
-            If MessageCondition Is Nothing OrElse MessageCondition.Matches(oSMS.From.Name) Then
+            If MessageCondition Is Nothing OrElse MessageCondition.Matches(oSMS.From.Address) Then
                 RaiseEvent MessageReceived(Me, New MessageInterceptorEventArgs(oSMS))
             End If
         End Sub

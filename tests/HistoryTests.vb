@@ -14,6 +14,8 @@ Public Class HistoryTests
         oPosition.Latitudine = nLatitude
         oPosition.Longitudine = 9.19
         oPosition.Velocita = nSpeed
+        ' No altitude, as the parser leaves it for a message without one.
+        oPosition.Altitudine = Double.NaN
         Return oPosition
     End Function
 
@@ -77,7 +79,7 @@ Public Class HistoryTests
         Dim aPositions As PositionCollection = TwoRoutes()
         aPositions.CalcSoste(New TimeSpan(0, 15, 0))
         Dim sFile As String = Path.Combine(Config.GetApplicationDataFolder(), "Viaggio.kmz")
-        Assert.True(Google.GeneraFilePercorso(sFile, "Viaggio", aPositions, Nothing))
+        Assert.True(Google.GeneraFilePercorso(sFile, "Viaggio & ritorno", aPositions, Nothing))
 
         Dim sKml As String
         Using oZip As New ZipFile(sFile)
@@ -89,9 +91,15 @@ Public Class HistoryTests
         End Using
         Dim aNames() As String = Text.RegularExpressions.Regex.Matches(sKml, "<name>([^<]*)</name>").Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Groups(1).Value).ToArray
         Assert.Equal(New String() {"INIZIO PERCORSO 1", "SOSTA 1.1", "FINE PERCORSO 1", "INIZIO PERCORSO 2", "FINE PERCORSO 2"}, aNames.Skip(aNames.Length - 5).ToArray)
+        ' Well-formed, with the name's "&" escaped, and a missing altitude written as 0.
+        Dim oKml As New Xml.XmlDocument
+        oKml.LoadXml(sKml)
+        Assert.Equal("Viaggio & ritorno", oKml.GetElementsByTagName("name")(0).InnerText)
+        Assert.DoesNotContain("NaN", sKml)
+        Assert.Contains("9.19,45.4,0" & Chars.Return, sKml)
 
         Dim sKmlFile As String = Path.ChangeExtension(sFile, ".kml")
-        Assert.True(Google.GeneraFilePercorso(sKmlFile, "Viaggio", aPositions, Nothing))
+        Assert.True(Google.GeneraFilePercorso(sKmlFile, "Viaggio & ritorno", aPositions, Nothing))
         Assert.Equal(sKml, File.ReadAllText(sKmlFile))
     End Sub
 

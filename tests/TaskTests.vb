@@ -97,6 +97,52 @@ Public Class TaskTests
     End Sub
 
     <Fact>
+    Public Sub ATaskResumesItsStepWhenLoadedAndRetriesASendThatFailed()
+        ' Saved active, every 2 days, one day into its cycle, with no recipient yet.
+        Dim dtAt As DateTime = DateTime.Now.AddSeconds(3)
+        Dim oINI As New AdINISettings
+        oINI("Main")("TasksCount") = "1"
+        With oINI("Task0")
+            .Item("Active") = "1"
+            .Item("Time") = New TimeSpan(dtAt.Hour, dtAt.Minute, dtAt.Second).Ticks.ToString
+            .Item("Description") = "Riprova"
+            .Item("Message") = New SMS("Posizione", "G123456#", "").ToString
+            .Item("TaskType") = "0"
+            .Item("Step") = "2"
+            .Item("LastStep") = "1"
+        End With
+        oINI.Save(Path.Combine(Config.GetApplicationDataFolder(), "tasks.txt"))
+        Dim nSent As Integer = TestEnv.Outbox().Length
+
+        ' Its day comes, it cannot send and tries again a minute later, once it has a recipient.
+        Dim oLoaded As SMSTask = Find(New SMSTasks(), "Riprova")
+        Threading.Thread.Sleep(5000)
+        Assert.Equal(nSent, TestEnv.Outbox().Length)
+        oLoaded.Recipient = New MRContacts.Contact("Auto", "+393331112222")
+        Threading.Thread.Sleep(62000)
+        oLoaded.Stop()
+        Assert.Equal(nSent + 1, TestEnv.Outbox().Length)
+    End Sub
+
+    <Fact>
+    Public Sub AFullListOfSavedMessagesKeepsTheNewOne()
+        Dim oINI As New AdINISettings
+        oINI("Data")("SMSsCount") = "500"
+        For i As Integer = 0 To 499
+            oINI("Data")("SMS" & i.ToString) = New SMS("M" & i.ToString("000"), "x", "").ToString
+        Next
+        Directory.CreateDirectory(SMSs.DataFolder("PIENO"))
+        oINI.Save(Path.Combine(SMSs.DataFolder("PIENO"), "sms.txt"))
+
+        Dim aSMSs As New SMSs("PIENO")
+        aSMSs.Add(New SMS("Nuovo", "y", ""))
+        aSMSs = New SMSs("PIENO")
+        Assert.Equal(500, aSMSs.Count)
+        Assert.Equal("y", aSMSs("Nuovo").Message)
+        aSMSs.Delete()
+    End Sub
+
+    <Fact>
     Public Sub TheSavedMessagesOfADeviceAreKeptSortedOneADescription()
         Dim aSMSs As New SMSs("TK102")
         aSMSs.Add(New SMS("Posizione", "G123456#", "una" & vbLf & "nota"))
@@ -109,6 +155,14 @@ Public Class TaskTests
         Assert.Contains("TK102", Directory.GetDirectories(SMSs.SMSsFolder).Select(Function(s) Path.GetFileName(s)))
 
         Assert.Equal("una" & vbLf & "nota", aSMSs("Posizione").Note)
+
+        ' A backslash before n stays as typed, and the separator stays inside its field.
+        aSMSs.Add(New SMS("Percorso|file", "C:
+ewoute", "a|b"))
+        aSMSs = New SMSs("TK102")
+        Assert.Equal("C:
+ewoute", aSMSs("Percorso|file").Message)
+        Assert.Equal("a|b", aSMSs("Percorso|file").Note)
 
         aSMSs.Delete()
         Assert.False(Directory.Exists(SMSs.DataFolder("TK102")))
