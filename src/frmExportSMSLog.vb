@@ -37,14 +37,14 @@ Public Class frmExportSMSLog
 		dtpFrom.Value = DateTime.Now.Date
 		dtpTo.Value = DateTime.Now
 
-		' Preselects the stop length of the last export; any other value leaves no option checked.
+		' Preselects the stop length of the last export; any other value checks the first option.
 		Select Case Main.CurrentSostaMinTime
-			Case 0
-				optSostaMinTime1.Checked = True
 			Case 1
 				optSostaMinTime2.Checked = True
 			Case 2
 				optSostaMinTime3.Checked = True
+			Case Else
+				optSostaMinTime1.Checked = True
 		End Select
 	End Sub
 

@@ -29,9 +29,9 @@ Public Class frmInputBox
                     blnFloat = False
                     blnSign = True
 
-                    ' Every numeric type is capped at 10 typed characters, sign and separator
-                    ' included.
-                    txtValue.MaxLength = 10
+                    ' Integer types take up to 20 typed characters, sign included, which holds
+                    ' every Int64 and UInt64 value; other numeric types are capped at 10.
+                    txtValue.MaxLength = 20
                     txtValue.Multiline = False
                     txtValue.AcceptsReturn = False
 
@@ -41,7 +41,7 @@ Public Class frmInputBox
                     blnFloat = False
                     blnSign = False
 
-                    txtValue.MaxLength = 10
+                    txtValue.MaxLength = 20
                     txtValue.Multiline = False
                     txtValue.AcceptsReturn = False
 

@@ -339,7 +339,7 @@ Partial Public Class frmInvioSMS
                 End If
             Next sms
         Else
-            MessageBox.Show(Language.LRS(101, "E' necessario specificare una descrizione per il messaggio."), Config.AppName, MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1) ' ... per salvare il testo è obbligatorio specificare una descrizione 
+            MessageBox.Show(Language.LRS(101, "E' necessario specificare una descrizione per il messaggio."), Config.AppName, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1) ' ... per salvare il testo è obbligatorio specificare una descrizione 
             Exit Sub
         End If
 
@@ -532,8 +532,11 @@ Partial Public Class frmInvioSMS
             If (nCurrentSelectedGroupIndex >= Me.cmbGroup.Items.Count) Then
                 nCurrentSelectedGroupIndex = Me.cmbGroup.Items.Count - 1
             End If
-            ' The group's stored data is deleted before the selection moves to another entry.
+            ' The group's stored data is deleted before the selection moves to another entry. The
+            ' selection is cleared first, so the entry that took the deleted group's index is
+            ' loaded as a change too.
             aSMSs.Delete()
+            Me.cmbGroup.SelectedIndex = -1
             Me.cmbGroup.SelectedIndex = nCurrentSelectedGroupIndex
             SetMenu()
         End If

@@ -102,7 +102,7 @@ Partial Public Class frmLanguage
                 Dim langInfo As New LanguageInfo("ITA", "ITALIANO")
                 Dim j As Integer = .Add(langInfo.Description)
                 aLanguages.Add(langInfo)
-                iLanguageIndex = j
+                If iLanguageIndex < 0 Then iLanguageIndex = j
             End If
 
             If iLanguageIndex >= 0 Then lstLanguages.SelectedIndex = iLanguageIndex

@@ -42,8 +42,13 @@ Public Class frmMessageBox
                     oTimer = New AdTimer()
                     AddHandler oTimer.Elapsed, AddressOf oTimer_Elapsed
                 End If
-                oTimer.Interval = Me.nTimeOut
-                oTimer.Start()
+                ' Zero or less means no timeout, as at Load.
+                If Me.nTimeOut > 0 Then
+                    oTimer.Interval = Me.nTimeOut
+                    oTimer.Start()
+                Else
+                    oTimer.Stop()
+                End If
             End If
         End Set
     End Property

@@ -277,9 +277,11 @@ Public Class frmSMSLog
 #End Region
 
   Private Sub frmSMSLog_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
-    ' Cleared first so that queued repeat ticks exit, then playback is stopped.
+    ' Cleared first so that queued repeat ticks exit, then playback and the repeat timer are
+    ' stopped.
     Me.blnFormLoaded = False
     StopSimulatore()
+    If (Me.tmrRepeat IsNot Nothing) Then Me.tmrRepeat.Dispose()
   End Sub
 
   Private Sub SetLanguage()
@@ -379,8 +381,8 @@ Public Class frmSMSLog
   Private Sub tmrSimulatore_Elapsed(ByVal sender As Object, ByVal e As EventArgs)
 
     ' Stopped at once so ticks never overlap. The flag is checked again because playback may have
-    ' stopped since the tick was queued.
-    If Me.tmrSimulatore.Enabled Then
+    ' stopped since the tick was queued; the timer is then already gone.
+    If Me.tmrSimulatore IsNot Nothing AndAlso Me.tmrSimulatore.Enabled Then
       Me.tmrSimulatore.Stop()
     End If
     If (Me.blnSimulazioneInCorso = False) Then

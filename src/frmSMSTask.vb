@@ -56,6 +56,7 @@ Public Class frmSMSTask
         End If
 
         ' Memorizza le selezioni fatte
+        nLastSelectedRecipientIndex = Me.cmbRecipient.SelectedIndex
         AppRegistryKey.SetValue("LastSelectedRecipientIndex2", nLastSelectedRecipientIndex)
 
         AppRegistryKey.SetValue("LastSelectedSMSsIndex2", nLastSelectedSMSsIndex)
@@ -122,8 +123,9 @@ Public Class frmSMSTask
                 nLastSelectedSMSsIndex = 0
             End If
             ' The change handler compares against nLastSelectedSMSsIndex, which already equals
-            ' this index, so FillList is not called from here.
+            ' this index, so a named group's messages are loaded here.
             .SelectedIndex = nLastSelectedSMSsIndex
+            If nLastSelectedSMSsIndex > 0 Then FillList(CType(.SelectedItem, String))
         End With
 
         With Me.cmbTaskType

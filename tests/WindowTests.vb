@@ -51,6 +51,25 @@ Public Class WindowTests
     End Sub
 
     <Fact>
+    Public Sub TheTaskWindowOpensOnTheGroupChosenLastWithItsMessages()
+        If Main.aMRContacts Is Nothing Then Main.aMRContacts = New MRContacts()
+        Dim aSMSs As New SMSs("GRUPPO")
+        aSMSs.Add(New SMS("Solo gruppo", "G1#", ""))
+        Dim oTask As New frmSMSTask
+        oTask.Show()
+        DirectCast(Control(oTask, "cmbGroup"), ComboBox).SelectedItem = "GRUPPO"
+        oTask.Close()
+
+        oTask = New frmSMSTask
+        oTask.Show()
+        Assert.Equal("GRUPPO", DirectCast(Control(oTask, "cmbGroup"), ComboBox).SelectedItem)
+        Assert.Equal(New Object() {"Solo gruppo"}, DirectCast(Control(oTask, "cmbMessage"), ComboBox).Items.Cast(Of Object).ToArray)
+        DirectCast(Control(oTask, "cmbGroup"), ComboBox).SelectedIndex = 0
+        oTask.Close()
+        aSMSs.Delete()
+    End Sub
+
+    <Fact>
     Public Sub TheOptionsChangeHowTheParserTakesAMessage()
         Dim oSMS2GPS As SMS2GPS = TestEnv.Receiver()
         Try
