@@ -38,7 +38,7 @@ Public Class SMS
     Public Overrides Function ToString() As String
         ' Backslashes are escaped first; otherwise the backslashes added for \p, \n and \r would
         ' be doubled as well. SEPARATOR is escaped within each field, before the fields are joined.
-        Dim s As String = sDescription.Replace("\", "\\").Replace(SEPARATOR, "\p") & SEPARATOR & sMessage.Replace("\", "\\").Replace(SEPARATOR, "\p") & SEPARATOR & sNote.Replace("\", "\\").Replace(SEPARATOR, "\p")
+        Dim s As String = Escape(sDescription) & SEPARATOR & Escape(sMessage) & SEPARATOR & Escape(sNote)
         s = s.Replace(Chars.LineFeed, "\n")
         s = s.Replace(Chars.Return, "\r")
         Return s
@@ -66,6 +66,10 @@ Public Class SMS
         Else
             Return Nothing
         End If
+    End Function
+
+    Private Shared Function Escape(ByVal sField As String) As String
+        Return sField.Replace("\", "\\").Replace(SEPARATOR, "\p")
     End Function
 
     Private Shared Function Unescape(ByVal oMatch As System.Text.RegularExpressions.Match) As String
