@@ -48,13 +48,13 @@ Public Class SMS
         ' Empty input or fewer than two fields gives Nothing. A missing note becomes an empty
         ' string, and the constructor trims the description.
         If Utility.IsEmptyValue(s) Then Return Nothing
-        Dim as_ As String() = s.Split(SEPARATOR)
+        Dim aFields As String() = s.Split(SEPARATOR)
         Dim Description, Message, Note As String
-        If as_.Length >= 2 Then
-            Description = as_(0)
-            Message = as_(1)
-            If as_.Length >= 3 Then
-                Note = as_(2)
+        If aFields.Length >= 2 Then
+            Description = aFields(0)
+            Message = aFields(1)
+            If aFields.Length >= 3 Then
+                Note = aFields(2)
             Else
                 Note = String.Empty
             End If

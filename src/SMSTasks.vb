@@ -326,8 +326,8 @@ Public Class SMSTasks
             Dim oINIFile As AdINISettings = New AdINISettings(DataFile)
             ' A missing TasksCount reads as 0. Sections are numbered Task0 to TaskN-1.
             Dim nTasksCount As Integer = Convert.ToInt32(oINIFile("Main").Item("TasksCount", "0"))
-            For nTaskCount As Integer = 0 To nTasksCount - 1
-                Dim oSMSTask As SMSTask = SMSTask.FromINISection(oINIFile("Task" & nTaskCount.ToString))
+            For nTaskNum As Integer = 0 To nTasksCount - 1
+                Dim oSMSTask As SMSTask = SMSTask.FromINISection(oINIFile("Task" & nTaskNum.ToString))
                 ' A section that yields Nothing is skipped, so the saved numbering closes up on
                 ' the next Save.
                 If Not oSMSTask Is Nothing Then
@@ -357,8 +357,8 @@ Public Class SMSTasks
     End Property
 #End Region
 #Region "Public Methods"
-    Public Sub Add(ByVal Contact As SMSTask)
-        aList.Add(Contact)
+    Public Sub Add(ByVal Task As SMSTask)
+        aList.Add(Task)
         ' Every change rewrites the whole file.
         Save()
     End Sub

@@ -91,23 +91,23 @@ Public Class frmInputBox
         End Set
     End Property
 
-    Private Sub txtValore_KeyPress(ByVal sender As Object, _
+    Private Sub txtValue_KeyPress(ByVal sender As Object, _
         ByVal e As System.Windows.Forms.KeyPressEventArgs) _
             Handles txtValue.KeyPress
         ' Text and Char types take every key; only numeric types are filtered.
         If (Not blnNumeric) Then Return
 
         'Keep processing only if valid character.
-        Dim strString As String = "0123456789" & Chars.BACK
+        Dim strValidChars As String = "0123456789" & Chars.BACK
         If (blnFloat) Then
-            strString &= Chars.DecimalSeparator
+            strValidChars &= Chars.DecimalSeparator
         End If
         If (blnSign) Then
-            strString &= "+-"
+            strValidChars &= "+-"
         End If
         ' Only single keys are checked; sign position and repeated separators are left for
         ' Validating to catch.
-        If (strString.IndexOf(e.KeyChar) < 0) Then
+        If (strValidChars.IndexOf(e.KeyChar) < 0) Then
             e.Handled = True
         End If
     End Sub

@@ -175,17 +175,17 @@ Partial Public Class frmInvioSMS
 
 #Region "Manage Recipients"
     Private Sub FillRecipients()                  ' Riempie la combo dei destinatari
-        Dim aContact As MRContacts.Contact
+        Dim oContact As MRContacts.Contact
 
         aRecipients.Clear()
 
         ' Dopo aver annullato il contenuto precedente carica nella ComboBox la lista dei destinatari
         Me.cmbRecipient.Items().Clear()
-        For Each aContact In Main.aMRContacts
+        For Each oContact In Main.aMRContacts
             ' Contacts without a phone number are left out of both the combo and aRecipients.
-            If (IsFullValue(aContact.PhoneNumber)) Then
-                aRecipients.Add(aContact)
-                Me.cmbRecipient.Items.Add(aContact.Name & " (" & aContact.PhoneNumber & ")")
+            If (IsFullValue(oContact.PhoneNumber)) Then
+                aRecipients.Add(oContact)
+                Me.cmbRecipient.Items.Add(oContact.Name & " (" & oContact.PhoneNumber & ")")
             End If
         Next
 
@@ -231,7 +231,7 @@ Partial Public Class frmInvioSMS
             Exit Sub
         End If
 
-        Dim aContact As MRContacts.Contact = aRecipients(Me.cmbRecipient.SelectedIndex)             'Recupera il numero di telefono a cui inviare l'SMS
+        Dim oContact As MRContacts.Contact = aRecipients(Me.cmbRecipient.SelectedIndex)             'Recupera il numero di telefono a cui inviare l'SMS
         Dim sms As SMS
         Dim sDescription As String = Me.cmbDescription.Text.Trim
         ' A send may go ahead without a description, but then the message is not saved.
@@ -300,7 +300,7 @@ Partial Public Class frmInvioSMS
         ' The saved list changes only after Send returns. If Send throws, nothing is deleted or
         ' added.
         Try
-            objSMS = New SmsMessage(aContact.PhoneNumber, sMessage)
+            objSMS = New SmsMessage(oContact.PhoneNumber, sMessage)
             objSMS.Send()
             If (Not (smsToUpdate Is Nothing)) Then
                 aSMSs.Delete(smsToUpdate)

@@ -654,7 +654,7 @@ Public Class frmSMSLog
   End Sub
 
   Private Sub mnuMenuDeleteSelectedSMS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuMenuDeleteSelectedSMS.Click
-    Dim oPrevious As SMSLog
+    Dim oNeighbour As SMSLog
 
     If (Me.oCurrentSMS Is Nothing) Then Exit Sub
     If (MessageBox.Show(Language.LRS(46, "Eliminare il messaggio SMS attualmente visualizzato ?%CL'operazione è irreversibile."), Config.AppName, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) <> DialogResult.Yes) Then
@@ -662,10 +662,10 @@ Public Class frmSMSLog
     End If
 
     ' The newer neighbour is shown after deletion, or the older one if this was the newest.
-    oPrevious = Me.oCurrentSMS.Next
-    If (oPrevious Is Nothing) Then oPrevious = Me.oCurrentSMS.Previous
+    oNeighbour = Me.oCurrentSMS.Next
+    If (oNeighbour Is Nothing) Then oNeighbour = Me.oCurrentSMS.Previous
     Me.oCurrentSMS.Delete()
-    Me.oCurrentSMS = oPrevious
+    Me.oCurrentSMS = oNeighbour
     Me.SetMenu()
   End Sub
 

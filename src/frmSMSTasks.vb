@@ -72,44 +72,44 @@ Public Class frmSMSTasks
     Private Sub mnuMenuAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuMenuAdd.Click
 
         ' Ricerca di un nome non utilizzato per il nuovo task
-        Dim c As Integer = 1
-        Dim r As String
+        Dim nCount As Integer = 1
+        Dim sName As String
         ' Takes the first name not already in use, compared case-insensitively: "SMS", then "SMS
         ' 02", "SMS 03" and so on. For example, if "SMS" and "sms 02" exist, the result is "SMS
-        ' 03". From c = 100 the format gives three digits.
+        ' 03". From nCount = 100 the format gives three digits.
         Do
-            r = "SMS"
-            If c > 1 Then r = r & " " & c.ToString("00")
+            sName = "SMS"
+            If nCount > 1 Then sName = sName & " " & nCount.ToString("00")
             Dim bFound As Boolean = False
             For Each oTask As SMSTask In aSMSTasks
-                If String.Compare(oTask.Description, r, True) = 0 Then
+                If String.Compare(oTask.Description, sName, True) = 0 Then
                     bFound = True
                     Exit For
                 End If
             Next
             If Not bFound Then Exit Do
-            c += 1
+            nCount += 1
         Loop
 
         ' Creazione del task e scrittura delle impostazioni
-        Dim oTask2 As New SMSTask
-        With oTask2
-            .Description = r
+        Dim oNewTask As New SMSTask
+        With oNewTask
+            .Description = sName
         End With
 
         ' Modifica del task
         Dim oDlg As New frmSMSTask
         With oDlg
             .Owner = Me
-            .SelectedTask = oTask2
+            .SelectedTask = oNewTask
             If .ShowDialog() = DialogResult.OK Then
                 ' The task joins the collection only on OK. It is appended at the end, like the
                 ' list row, so the two indexes stay aligned.
-                aSMSTasks.Add(oTask2)
+                aSMSTasks.Add(oNewTask)
                 With lstTasks
                     ' Items.Add returns the new row's index, which becomes the selection.
-                    .SelectedIndex = .Items.Add(oTask2.Description)
-                    .Items(.SelectedIndex) = oTask2.Description
+                    .SelectedIndex = .Items.Add(oNewTask.Description)
+                    .Items(.SelectedIndex) = oNewTask.Description
                 End With
             End If
         End With
