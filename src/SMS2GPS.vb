@@ -786,7 +786,7 @@ Public Class SMS2GPS
                     End If
                     ' One file per message, named from the local time to the second and the
                     ' sender.
-                    Dim sw As New IO.StreamWriter(Path.Combine(dirpath.FullName, "SMSError_" & DateTime.Now.ToString("yyMMddHHmmss").ToString & "_" & Sender & ".txt"), False, Encoding.UTF8)
+                    Dim sw As New IO.StreamWriter(Path.Combine(dirpath.FullName, "SMSError_" & DateTime.Now.ToString("yyMMddHHmmss") & "_" & Sender & ".txt"), False, Encoding.UTF8)
                     sw.Write(Message)
                     sw.Flush()
                     sw.Close()

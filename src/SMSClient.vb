@@ -112,14 +112,12 @@ Public Class SMSClient
     Me.disposedValue = True
   End Sub
 
-#Region " IDisposable Support "
   ' Questo codice è aggiunto da Visual Basic per implementare in modo corretto il modello Disposable.
   Public Sub Dispose() Implements IDisposable.Dispose
     ' Non modificare questo codice. Inserire il codice di pulitura in Dispose(ByVal disposing As Boolean).
     Dispose(True)
     GC.SuppressFinalize(Me)
   End Sub
-#End Region
 #End Region
 
 

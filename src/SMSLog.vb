@@ -271,8 +271,8 @@ Public Class SMSLog
       ' joining a following n or r, so "C:\new" is stored as "C:\\ new" and is not read back with
       ' a CR.
       sText = sText.Replace("\", "\\ ")
-      sText = sText.Replace(Chars.Return(), "\n".ToString)
-      sText = sText.Replace(Chars.LineFeed(), "\r".ToString)
+      sText = sText.Replace(Chars.Return(), "\n")
+      sText = sText.Replace(Chars.LineFeed(), "\r")
       oStreamWriter.WriteLine(sText)
     End If
     If Utility.IsFullValue(Me.sKey) Then

@@ -246,8 +246,7 @@ Partial Public Class SMSTask
         Else
             ' Dovendo ancora inviare l'SMS, ritento in seguito.
             Dim tsDelta As New TimeSpan(0, 1, 0)
-            Dim tsTotal As TimeSpan = tsDelta
-            nTimeToStart = Convert.ToInt32(tsTotal.TotalMilliseconds)
+            nTimeToStart = Convert.ToInt32(tsDelta.TotalMilliseconds)
         End If
         tmrTask.Start(nTimeToStart)
     End Sub

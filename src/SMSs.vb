@@ -37,15 +37,11 @@ Public Class SMSs
       oSettings = Nothing
       aList.Sort()
     Else
-      Dim nAt2 As Integer
-      Dim oItem2 As SMS
-      Dim nCount2 As Integer
-
-      nCount2 = Convert.ToInt32(Main.AppRegistryKey.GetValue("SMSsCount", 0))
-      For nAt2 = 0 To nCount2 - 1
-        oItem2 = SMS.FromString(Convert.ToString(Main.AppRegistryKey.GetValue("SMS" & nAt2.ToString, String.Empty)))
-        If Not oItem2 Is Nothing Then
-          aList.Add(oItem2)
+      nCount = Convert.ToInt32(Main.AppRegistryKey.GetValue("SMSsCount", 0))
+      For nAt = 0 To nCount - 1
+        oItem = SMS.FromString(Convert.ToString(Main.AppRegistryKey.GetValue("SMS" & nAt.ToString, String.Empty)))
+        If Not oItem Is Nothing Then
+          aList.Add(oItem)
         End If
       Next
       aList.Sort()

@@ -4,13 +4,13 @@ Option Strict On
 Public Class frmExportSMSLog
 
 	Private Sub SetLanguage()
-		Me.Text = Language.LRS(120, "Esporta percorso", New String() {})
-		Me.mnuExit.Text = Language.LRS(61, "Esci", New String() {})
-		Me.mnuOK.Text = Language.LRS(82, "OK", New String() {})
+		Me.Text = Language.LRS(120, "Esporta percorso")
+		Me.mnuExit.Text = Language.LRS(61, "Esci")
+		Me.mnuOK.Text = Language.LRS(82, "OK")
 
-		Me.lblFrom.Text = Language.LRS(123, "Data e ora inizio", New String() {})
-		Me.lblTo.Text = Language.LRS(124, "Data e ora fine", New String() {})
-		Me.lblSostaMinTime.Text = Language.LRS(122, "Rileva esclusivamente soste superiori a", New String() {})
+		Me.lblFrom.Text = Language.LRS(123, "Data e ora inizio")
+		Me.lblTo.Text = Language.LRS(124, "Data e ora fine")
+		Me.lblSostaMinTime.Text = Language.LRS(122, "Rileva esclusivamente soste superiori a")
 
 		Me.optSostaMinTime1.Text = TimeSpanToText(Main.SostaMinTime(0))
 		Me.optSostaMinTime2.Text = TimeSpanToText(Main.SostaMinTime(1))
@@ -82,7 +82,7 @@ Public Class frmExportSMSLog
 		sfd = New SaveFileDialog
 		With sfd
 			.FileName = Config.AppName & ".kmz"
-			.Filter = Language.LRS(133, "File Google Earth", New String() {}) & " (*.kmz)|*.kmz|" & Language.LRS(134, "Tutti i files", New String() {}) & "|*.*"
+			.Filter = Language.LRS(133, "File Google Earth") & " (*.kmz)|*.kmz|" & Language.LRS(134, "Tutti i files") & "|*.*"
 
 			If (.ShowDialog() <> DialogResult.OK) Then
 				.Dispose()
@@ -130,7 +130,7 @@ Public Class frmExportSMSLog
 		Loop
 
 		If (pcPositions.Count <= 0) Then
-			MessageBox.Show(Language.LRS(132, "Nessuna posizione disponibile nell'intervallo specificato.", New String() {}), Config.AppName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+			MessageBox.Show(Language.LRS(132, "Nessuna posizione disponibile nell'intervallo specificato."), Config.AppName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
 			prgExport.Visible = False
 			Exit Sub
 		End If
@@ -153,9 +153,9 @@ Public Class frmExportSMSLog
 		' The file name without extension becomes the track name, e.g. "\Temp\Trip.kmz" gives
 		' "Trip".
 		If Google.GeneraFilePercorso(strFileName, IO.Path.GetFileNameWithoutExtension(strFileName), pcPositions, Nothing) Then
-			MessageBox.Show(Language.LRS(135, "File correttamente generato", New String() {}), Config.AppName, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
+			MessageBox.Show(Language.LRS(135, "File correttamente generato"), Config.AppName, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
 		Else
-			MessageBox.Show(Language.LRS(136, "Impossibile generare il file", New String() {}), Config.AppName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+			MessageBox.Show(Language.LRS(136, "Impossibile generare il file"), Config.AppName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
 		End If
 
 		prgExport.Visible = False
@@ -169,35 +169,35 @@ Public Class frmExportSMSLog
 		Dim strText As String = String.Empty
 
 		If ts.Hours = 1 Then
-			strText = strText & Language.LRS(125, "Un'ora", New String() {}) & " "
+			strText = strText & Language.LRS(125, "Un'ora") & " "
 		ElseIf ts.Hours > 1 Then
-			strText = strText & ts.Hours.ToString() & " " & Language.LRS(128, "ore", New String() {}) & " "
+			strText = strText & ts.Hours.ToString() & " " & Language.LRS(128, "ore") & " "
 		End If
 
 		If ts.Minutes > 0 Then
 			If strText.Length > 0 And ts.Seconds = 0 Then
-				strText = strText & " " & Language.LRS(131, "e", New String() {}) & " "
+				strText = strText & " " & Language.LRS(131, "e") & " "
 			End If
 			If ts.Minutes = 1 Then
-				strText = strText & Language.LRS(126, "un minuto", New String() {}) & " "
+				strText = strText & Language.LRS(126, "un minuto") & " "
 			ElseIf ts.Minutes > 1 Then
-				strText = strText & ts.Minutes.ToString() & " " & Language.LRS(129, "minuti", New String() {}) & " "
+				strText = strText & ts.Minutes.ToString() & " " & Language.LRS(129, "minuti") & " "
 			End If
 		End If
 
 		If ts.Seconds > 0 Then
 			If strText.Length > 0 Then
-				strText = strText & " " & Language.LRS(131, "e", New String() {}) & " "
+				strText = strText & " " & Language.LRS(131, "e") & " "
 			End If
 			If ts.Seconds = 1 Then
-				strText &= Language.LRS(127, "un secondo", New String() {})
+				strText &= Language.LRS(127, "un secondo")
 			ElseIf ts.Seconds > 1 Then
-				strText = strText & ts.Seconds.ToString() & " " & Language.LRS(130, "secondi", New String() {})
+				strText = strText & ts.Seconds.ToString() & " " & Language.LRS(130, "secondi")
 			End If
 		End If
 
 		If strText.Length = 0 Then
-			strText = "0 " & Language.LRS(130, "secondi", New String() {})
+			strText = "0 " & Language.LRS(130, "secondi")
 		End If
 
 		Return strText.Trim()

@@ -216,7 +216,7 @@ Partial Public Class frmInvioSMS
 
     Private Sub txtMessage_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtMessage.KeyPress, txtNote.KeyPress
         ' Typed '|' characters are discarded in both the message and the note boxes.
-        If (e.KeyChar = "|"c) Then
+        If (e.KeyChar = SMS.SEPARATOR) Then
             e.Handled = True
             Exit Sub
         End If

@@ -177,8 +177,6 @@ Public Class frmSMSLog
   End Function
 
   Private Sub tmrRepeat_Elapsed(ByVal sender As Object, ByVal e As EventArgs)
-    Dim oEx As Exception
-
     ' Ticks arriving before load completes or after Closing are ignored.
     If Not Me.blnFormLoaded Then Exit Sub
 
@@ -202,7 +200,6 @@ Public Class frmSMSLog
         End If
       End If
     Catch ex As Exception
-      oEx = ex
     End Try
   End Sub
 
