@@ -31,24 +31,24 @@ Public Class frmBrowseForFolder
 				InitializeTree()
 			End If
 
-			Dim lngPos As Integer, lngNext As Integer
+			Dim nPos As Integer, nNext As Integer
 			Dim tnNode As TreeNode, tnChild As TreeNode
 			Dim strName As String, blnFound As Boolean
 
-			lngPos = 0
+			nPos = 0
 			tnNode = trvFolders.Nodes(0)
 			' The first character is skipped as the leading "\" (or "/"); a trailing one ends the
 			' loop without an empty segment. Example: "\Storage Card\GPS" finds "Storage Card",
 			' then "GPS".
-			While lngPos < (Value.Length - 1)
-				lngNext = Value.IndexOfAny(New Char() {"\"c, "/"c}, lngPos + 1)
-				If (lngNext < 0) Then
-					lngNext = Value.Length
+			While nPos < (Value.Length - 1)
+				nNext = Value.IndexOfAny(New Char() {"\"c, "/"c}, nPos + 1)
+				If (nNext < 0) Then
+					nNext = Value.Length
 				End If
 
 				' Expanding loads the children through BeforeExpand before they are searched.
 				tnNode.Expand()
-				strName = Value.Substring(lngPos + 1, lngNext - lngPos - 1)
+				strName = Value.Substring(nPos + 1, nNext - nPos - 1)
 				blnFound = False
 				For Each tnChild In tnNode.Nodes
 					If (String.Compare(tnChild.Text, strName, True) = 0) Then
@@ -59,7 +59,7 @@ Public Class frmBrowseForFolder
 				Next
 				If (Not blnFound) Then Exit While
 
-				lngPos = lngNext
+				nPos = nNext
 			End While
 
 			trvFolders.SelectedNode = tnNode

@@ -72,9 +72,9 @@ Public Class frmExportSMSLog
 		Dim sfd As SaveFileDialog
 		Dim tmFrom, tmTo As DateTime
 		Dim pcPositions As PositionCollection
-		Dim lngPosition As Integer
+		Dim nPosition As Integer
 
-		Dim smsL As SMSLog
+		Dim oSMSLog As SMSLog
 		Dim tmData As DateTime
 
 		Dim strFileName As String = Nothing
@@ -106,25 +106,25 @@ Public Class frmExportSMSLog
 
 		pcPositions = New PositionCollection
 
-		lngPosition = 0
-		smsL = SMSLog.FirstSMS()
-		Do While (smsL IsNot Nothing)
-			If smsL.HasPosition Then
+		nPosition = 0
+		oSMSLog = SMSLog.FirstSMS()
+		Do While (oSMSLog IsNot Nothing)
+			If oSMSLog.HasPosition Then
 				' Converted to local time to match the picker values; both ends are inclusive.
-				tmData = smsL.Position.DataOra.ToLocalTime
+				tmData = oSMSLog.Position.DataOra.ToLocalTime
 				If (tmData >= tmFrom) AndAlso (tmData <= tmTo) Then
-					pcPositions.Add(smsL.Position)
+					pcPositions.Add(oSMSLog.Position)
 				End If
 			End If
 
-			smsL = smsL.Next()
-			lngPosition += 1
+			oSMSLog = oSMSLog.Next()
+			nPosition += 1
 			' True only for multiples of 10: 20 / 10 = 2 equals 20 \ 10, but 25 / 10 = 2.5 does
 			' not.
-			If (lngPosition / 10 = (lngPosition \ 10)) Then
+			If (nPosition / 10 = (nPosition \ 10)) Then
 				' Clamped so more messages than the count taken at the start cannot exceed
 				' Maximum.
-				prgExport.Value = Math.Min(prgExport.Maximum, lngPosition)
+				prgExport.Value = Math.Min(prgExport.Maximum, nPosition)
 				prgExport.Refresh()
 			End If
 		Loop
