@@ -229,9 +229,9 @@ Public Class AdINISettings
 			If s.Length > 0 Then
 				If s.StartsWith("[") AndAlso s.EndsWith("]") Then
 					'Siamo su un nuovo etichetta
-					Dim ss As String = s.Substring(1, s.Length - 2).Trim()
-					If ss.Length > 0 Then
-						oCurrent = New INISection(ss)
+					Dim sSectionName As String = s.Substring(1, s.Length - 2).Trim()
+					If sSectionName.Length > 0 Then
+						oCurrent = New INISection(sSectionName)
 						' A repeated header adds a second section with the same name, and lookups
 						' by name always find the first one.
 						aSections.Add(oCurrent)

@@ -11,12 +11,12 @@ Public Class NMEA
     ''' is "*" plus two uppercase hex digits, e.g. "AB" gives 41 xor 42 = "*03".
     ''' </summary>
     Public Shared Function CalcCRC(ByVal Command As String) As String
-        Dim bte As Byte
-        bte = 0
+        Dim nCRC As Byte
+        nCRC = 0
         For i As Integer = 0 To Command.Length - 1
-            bte = bte Xor Encoding.ASCII.GetBytes(Command.Chars(i))(0)
+            nCRC = nCRC Xor Encoding.ASCII.GetBytes(Command.Chars(i))(0)
         Next i
-        Return "*" & bte.ToString("x").PadLeft(2, "0"c).ToUpper
+        Return "*" & nCRC.ToString("x").PadLeft(2, "0"c).ToUpper
     End Function
 
     Public Shared Function NMEALatitudeToDouble(s As String) As Double

@@ -68,7 +68,7 @@ Public Class Position
     ''' <summary>
     ''' The ICloneable route returns the same copy as the typed Clone.
     ''' </summary>
-    Protected Function Clone_() As Object Implements System.ICloneable.Clone
+    Protected Function ICloneable_Clone() As Object Implements System.ICloneable.Clone
         Return Clone()
     End Function
 
@@ -103,8 +103,8 @@ Public Class Position
     ''' PositionType are not read.
     ''' </summary>
     Public Shared Function Parse(s As String) As Position
-        Dim w() As String = s.Split(";"c)
-        If w.Length < 10 Then Return Nothing
+        Dim aFields() As String = s.Split(";"c)
+        If aFields.Length < 10 Then Return Nothing
 
         'DataType 1 = GPRS ( EST;11;20090220110622;13.44732;38.08648;138.1;0.42;0;1.111;E )
 
@@ -124,36 +124,36 @@ Public Class Position
         '12: GSM Cell
 
         Dim p As New Position()
-        p.VehicleName = w(0)
-        p.NumSatelliti = Integer.Parse(w(1), System.Globalization.CultureInfo.InvariantCulture)
+        p.VehicleName = aFields(0)
+        p.NumSatelliti = Integer.Parse(aFields(1), System.Globalization.CultureInfo.InvariantCulture)
         ' The timestamp must be exactly 14 digits, yyyyMMddHHmmss.
-        p.DataOra = DateTime.ParseExact(w(2), "yyyyMMddHHmmss", System.Globalization.CultureInfo.InvariantCulture)
-        p.Longitudine = Double.Parse(w(3), System.Globalization.CultureInfo.InvariantCulture)
-        p.Latitudine = Double.Parse(w(4), System.Globalization.CultureInfo.InvariantCulture)
-        p.Direzione = Single.Parse(w(5), System.Globalization.CultureInfo.InvariantCulture)
-        p.Velocita = Single.Parse(w(6), System.Globalization.CultureInfo.InvariantCulture)
-        p.Altitudine = Single.Parse(w(7), System.Globalization.CultureInfo.InvariantCulture)
-        p.Batteria = Single.Parse(w(8), System.Globalization.CultureInfo.InvariantCulture)
+        p.DataOra = DateTime.ParseExact(aFields(2), "yyyyMMddHHmmss", System.Globalization.CultureInfo.InvariantCulture)
+        p.Longitudine = Double.Parse(aFields(3), System.Globalization.CultureInfo.InvariantCulture)
+        p.Latitudine = Double.Parse(aFields(4), System.Globalization.CultureInfo.InvariantCulture)
+        p.Direzione = Single.Parse(aFields(5), System.Globalization.CultureInfo.InvariantCulture)
+        p.Velocita = Single.Parse(aFields(6), System.Globalization.CultureInfo.InvariantCulture)
+        p.Altitudine = Single.Parse(aFields(7), System.Globalization.CultureInfo.InvariantCulture)
+        p.Batteria = Single.Parse(aFields(8), System.Globalization.CultureInfo.InvariantCulture)
         ' Any value other than "E" counts as not external.
-        p.AlimentazioneEsterna = (w(9) = "E")
-        If w.Length > 10 Then
-            p.Track = Integer.Parse(w(10), System.Globalization.CultureInfo.InvariantCulture)
+        p.AlimentazioneEsterna = (aFields(9) = "E")
+        If aFields.Length > 10 Then
+            p.Track = Integer.Parse(aFields(10), System.Globalization.CultureInfo.InvariantCulture)
         End If
         p.IsValid = enumPositionValid.Unknown
-        If w.Length > 11 Then
-            Select Case w(11)
+        If aFields.Length > 11 Then
+            Select Case aFields(11)
                 Case "A"
                     p.IsValid = enumPositionValid.Valid
                 Case "V"
                     p.IsValid = enumPositionValid.Invalid
             End Select
         End If
-        If w.Length > 12 Then
-            p.GSMCell = w(12)
+        If aFields.Length > 12 Then
+            p.GSMCell = aFields(12)
         End If
         p.State = enumPositionState.Unknown
-        If w.Length > 13 Then
-            Select Case w(13)
+        If aFields.Length > 13 Then
+            Select Case aFields(13)
                 Case "M"
                     p.State = enumPositionState.Moving
                 Case "F"
