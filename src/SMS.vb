@@ -36,12 +36,8 @@ Public Class SMS
     End Property
 
     Public Overrides Function ToString() As String
-        ' Backslashes are escaped first; otherwise the backslashes added for \p, \n and \r would
-        ' be doubled as well. SEPARATOR is escaped within each field, before the fields are joined.
-        Dim s As String = Escape(sDescription) & SEPARATOR & Escape(sMessage) & SEPARATOR & Escape(sNote)
-        s = s.Replace(Chars.LineFeed, "\n")
-        s = s.Replace(Chars.Return, "\r")
-        Return s
+        ' Each field is escaped before the fields are joined, so a SEPARATOR inside one stays in it.
+        Return Escape(sDescription) & SEPARATOR & Escape(sMessage) & SEPARATOR & Escape(sNote)
     End Function
 
     Public Shared Function FromString(ByVal s As String) As SMS
@@ -58,10 +54,9 @@ Public Class SMS
             Else
                 Note = String.Empty
             End If
-            ' Read left to right, so the second "\" of an escaped backslash never starts a \n or \r.
-            Description = System.Text.RegularExpressions.Regex.Replace(Description, "\\[\\nrp]", AddressOf Unescape)
-            Message = System.Text.RegularExpressions.Regex.Replace(Message, "\\[\\nrp]", AddressOf Unescape)
-            Note = System.Text.RegularExpressions.Regex.Replace(Note, "\\[\\nrp]", AddressOf Unescape)
+            Description = Unescape(Description)
+            Message = Unescape(Message)
+            Note = Unescape(Note)
             Return New SMS(Description, Message, Note)
         Else
             Return Nothing
@@ -69,10 +64,17 @@ Public Class SMS
     End Function
 
     Private Shared Function Escape(ByVal sField As String) As String
-        Return sField.Replace("\", "\\").Replace(SEPARATOR, "\p")
+        ' Backslashes are escaped first; otherwise the backslashes added for \p, \n and \r would
+        ' be doubled as well.
+        Return sField.Replace("\", "\\").Replace(SEPARATOR, "\p").Replace(Chars.LineFeed, "\n").Replace(Chars.Return, "\r")
     End Function
 
-    Private Shared Function Unescape(ByVal oMatch As System.Text.RegularExpressions.Match) As String
+    Private Shared Function Unescape(ByVal sField As String) As String
+        ' Read left to right, so the second "\" of an escaped backslash never starts a \n or \r.
+        Return System.Text.RegularExpressions.Regex.Replace(sField, "\\[\\nrp]", AddressOf UnescapeMatch)
+    End Function
+
+    Private Shared Function UnescapeMatch(ByVal oMatch As System.Text.RegularExpressions.Match) As String
         Select Case oMatch.Value
             Case "\n" : Return Chars.LineFeed
             Case "\r" : Return Chars.Return
