@@ -144,6 +144,15 @@ Public Class Google
         Return Color.A.ToString("x2") & Color.B.ToString("x2") & Color.G.ToString("x2") & Color.R.ToString("x2")
     End Function
 
+    Private Shared Function GetCoordinates(ByVal Position As Position) As String
+        ' KML wants longitude before latitude. InvariantCulture keeps the decimal point a "." on
+        ' any locale, since "," separates the values. A missing altitude (NaN) is written as 0, the
+        ' ground the track is clamped to.
+        With Position
+            Return .Longitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .Latitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & If(Double.IsNaN(.Altitudine), 0d, .Altitudine).ToString(System.Globalization.CultureInfo.InvariantCulture)
+        End With
+    End Function
+
     Public Shared Function GeneraFilePercorso(ByVal FileName As String, ByVal VehicleName As String, ByVal Positions As PositionCollection, ByVal ProcessProc As ProgressHandler) As Boolean
         Dim bIsKMZ As Boolean
         Dim fs As FileStream
@@ -208,10 +217,7 @@ Public Class Google
                     If nPercorsoCorrente > 0 Then
                         nLunghezza += NMEA.Distance2P(Positions.Item(nPercorsoCorrente), Positions.Item(nPercorsoCorrente - 1))
                     End If
-                    ' KML wants longitude before latitude. InvariantCulture keeps the decimal
-                    ' point a "." on any locale, since "," separates the values. A missing
-                    ' altitude (NaN) is written as 0, the ground the track is clamped to.
-                    sw.WriteLine("                        " & .Longitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .Latitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & If(Double.IsNaN(.Altitudine), 0d, .Altitudine).ToString(System.Globalization.CultureInfo.InvariantCulture))
+                    sw.WriteLine("                        " & GetCoordinates(Positions.Item(nPercorsoCorrente)))
                 End With
             Next
 
@@ -307,7 +313,7 @@ Public Class Google
                     sw.WriteLine("                <styleUrl>#" & sStyleUrl & "</styleUrl>")
                     sw.WriteLine("                <Point>")
                     sw.WriteLine("                    <coordinates>")
-                    sw.WriteLine("                        " & .Longitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & .Latitudine.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & If(Double.IsNaN(.Altitudine), 0d, .Altitudine).ToString(System.Globalization.CultureInfo.InvariantCulture))
+                    sw.WriteLine("                        " & GetCoordinates(Positions.Item(nPercorsoCorrente)))
                     sw.WriteLine("                    </coordinates>")
                     sw.WriteLine("                </Point>")
                     sw.WriteLine("            </Placemark>")
