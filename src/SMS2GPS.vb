@@ -816,18 +816,13 @@ Public Class SMS2GPS
 
     ''' <summary>
     ''' When appending would pass 30000 characters, the whole log is discarded first. Line ends are
-    ''' then normalised to CRLF. CRLF is reduced to LF first so it is not doubled: "a" CRLF "b" CR
-    ''' "c" LF becomes "a" CRLF "b" CRLF "c" CRLF.
+    ''' then unified to CRLF.
     ''' </summary>
     Private Sub AddLog(ByVal Message As String)
         If sLog.Length + Message.Length > 30000 Then
             sLog = String.Empty
         End If
-        Dim sMessage As String = Message
-        sMessage = sMessage.Replace(Chars.CRLF(), Chars.LineFeed())
-        sMessage = sMessage.Replace(Chars.Return(), Chars.LineFeed())
-        sMessage = sMessage.Replace(Chars.LineFeed(), Chars.CRLF())
-        sLog &= sMessage
+        sLog &= Utility.UnifyCrLf(Message)
     End Sub
 
     Public ReadOnly Property Log() As String

@@ -34,6 +34,15 @@ Public Module Utility
     End Function
 
     ''' <summary>
+    ''' Every line break becomes CRLF. CRLF and lone CR become LF first, then every LF becomes CRLF;
+    ''' replacing lone CR first would turn each CRLF into two breaks. For example "a\rb\nc\r\nd"
+    ''' becomes "a\r\nb\r\nc\r\nd".
+    ''' </summary>
+    Public Function UnifyCrLf(ByVal Value As String) As String
+        Return Value.Replace(Chars.CRLF(), Chars.LineFeed()).Replace(Chars.Return(), Chars.LineFeed()).Replace(Chars.LineFeed(), Chars.CRLF())
+    End Function
+
+    ''' <summary>
     ''' Manda la form in secondo piano.
     ''' </summary>
     Public Sub MinimizeForm(ByVal Form As Form)

@@ -238,12 +238,8 @@ Public Class frmSMSLog
       Me.txtDateTime.Text = Me.oCurrentSMS.DataOra.ToShortDateString & " " & Me.oCurrentSMS.DataOra.ToLongTimeString
 
       strMessage = Me.oCurrentSMS.Message
-      ' Line breaks are unified to CRLF for the multiline TextBox. CRLF and lone CR become LF
-      ' first, then every LF becomes CRLF. Replacing lone CR first would turn each CRLF into two
-      ' breaks. For example "a\rb\nc\r\nd" becomes "a\r\nb\r\nc\r\nd".
-      strMessage = strMessage.Replace(Chars.CRLF, Chars.LineFeed)
-      strMessage = strMessage.Replace(Chars.Return, Chars.LineFeed)
-      strMessage = strMessage.Replace(Chars.LineFeed, Chars.CRLF)
+      ' Line breaks are unified to CRLF for the multiline TextBox.
+      strMessage = Utility.UnifyCrLf(strMessage)
       Me.txtMessage.Text = strMessage
 
       Me.mnuMenuDeleteOldSMS.Enabled = (Me.oCurrentSMS.HasPrevious = True) AndAlso (Me.blnSimulazioneInCorso = False)
